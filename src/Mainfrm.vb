@@ -36,7 +36,7 @@ Public Class Mainfrm
     End Sub
 
     Public Shared Sub Main(ByVal CmdArgs() As String)
-
+        Application.Run(New Mainfrm)
     End Sub
 
     Private Sub Mainfrm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -218,6 +218,8 @@ Public Class Mainfrm
                 lblStat.Text = ""
                 Panel4.Visible = True
                 Panel4.BringToFront()
+                ' Mono stacks the Start button under the label beside it.
+                cmdStart.BringToFront()
                 Exit Select
             Case 3
                 ShowPanel7()
@@ -434,7 +436,7 @@ Public Class Mainfrm
         If InStr(InName, ".") > 1 Then
             InName = Mid(InName, 1, InStrRev(InName, ".") - 1)
         End If
-        InName = Mid(InName, InStrRev(InName, "\") + 1)
+        InName = Mid(InName, InStrRev(InName, Path.DirectorySeparatorChar) + 1)
 
         Dim OL As String = FB2.SelectedPath & "\DVD-VIDEO - " & InName
 
@@ -525,7 +527,7 @@ Public Class Mainfrm
         If InStr(InName, ".") > 1 Then
             InName = Mid(InName, 1, InStrRev(InName, ".") - 1)
         End If
-        InName = Mid(InName, InStrRev(InName, "\") + 1)
+        InName = Mid(InName, InStrRev(InName, Path.DirectorySeparatorChar) + 1)
 
         Dim OL As String = FB2.SelectedPath & "\DVD-VIDEO - " & InName
         UnlockCDDrives()
@@ -639,14 +641,14 @@ Public Class Mainfrm
         Else
             Try
                 Dim arr1() As String
-                arr1 = Directory.GetFiles(Mid(DropDrive.Items.Item(DropDrive.SelectedIndex).ToString, 1, 2) & "\VIDEO_TS")
+                arr1 = Directory.GetFiles(Path.GetFullPath(Mid(DropDrive.Items.Item(DropDrive.SelectedIndex).ToString, 1, 2) & "\VIDEO_TS"))
                 For i2 As Integer = 0 To UBound(arr1)
-                    arr1(i2) = Mid(arr1(i2), InStrRev(arr1(i2), "\") + 1)
+                    arr1(i2) = Mid(arr1(i2), InStrRev(arr1(i2), Path.DirectorySeparatorChar) + 1)
                 Next
                 Array.Sort(arr1)
 
                 For i2 As Integer = 0 To UBound(arr1)
-                    Dim DestFileinfo As New System.IO.FileInfo(Mid(DropDrive.Items.Item(DropDrive.SelectedIndex).ToString, 1, 2) & "\VIDEO_TS\" & arr1(i2))
+                    Dim DestFileinfo As New System.IO.FileInfo(Path.GetFullPath(Mid(DropDrive.Items.Item(DropDrive.SelectedIndex).ToString, 1, 2) & "\VIDEO_TS\" & arr1(i2)))
                     Try
                         Dim inFileInfo As New System.IO.FileInfo(OL & "\VIDEO_TS\" & arr1(i2))
                         If DestFileinfo.Length <> inFileInfo.Length Then
@@ -718,7 +720,7 @@ Public Class Mainfrm
         If InStr(OL, ".") > 1 Then
             OL = Mid(OL, 1, InStrRev(OL, ".") - 1)
         End If
-        OL = Mid(OL, InStrRev(OL, "\") + 1)
+        OL = Mid(OL, InStrRev(OL, Path.DirectorySeparatorChar) + 1)
 
         OL = FB2.SelectedPath & "\DVD-VIDEO - " & OL
 
@@ -1178,7 +1180,7 @@ Public Class Mainfrm
                             End Try
                         End If
 
-                        Dim MPGFile As New System.IO.FileInfo(Application.StartupPath & "\TEMP\TEMP_" & pcount.ToString & ".mpg")
+                        Dim MPGFile As New System.IO.FileInfo(Application.StartupPath & "\temp\TEMP_" & pcount.ToString & ".mpg")
                         Dim MPGFileLength As Integer
 
                         ' This is the size rounded to the nearest MB. TotSize is the sum of these
@@ -1456,7 +1458,7 @@ Public Class Mainfrm
         If InStr(InName, ".") > 1 Then
             InName = Mid(InName, 1, InStrRev(InName, ".") - 1)
         End If
-        InName = Mid(InName, InStrRev(InName, "\") + 1)
+        InName = Mid(InName, InStrRev(InName, Path.DirectorySeparatorChar) + 1)
 
         Dim OL As String = FB2.SelectedPath & "\DVD-VIDEO - " & InName
 
@@ -1787,7 +1789,7 @@ Public Class Mainfrm
     ''' </summary>
     Function GetStartOfPic(ByVal Filename As String) As Integer
         Dim bmp1 As Bitmap
-        bmp1 = New Bitmap(Filename)
+        bmp1 = New Bitmap(Filename.Replace("\", Path.DirectorySeparatorChar))
         Dim x As Integer
         For y As Integer = 1 To 230
             For x = (20 + (5 * Rnd)) To 700 Step 2
@@ -1814,7 +1816,7 @@ Public Class Mainfrm
     ''' </summary>
     Function GetendOfPic(ByVal Filename As String) As Integer
         Dim bmp1 As Bitmap
-        bmp1 = New Bitmap(Filename)
+        bmp1 = New Bitmap(Filename.Replace("\", Path.DirectorySeparatorChar))
         Dim x As Integer
         For y As Integer = TargetHeight - 1 To 20 Step -1
             For x = (20 + (5 * Rnd)) To 700 Step 2
@@ -1840,7 +1842,7 @@ Public Class Mainfrm
     ''' </summary>
     Function GetEndOfPicX(ByVal Filename As String) As Integer
         Dim bmp1 As Bitmap
-        bmp1 = New Bitmap(Filename)
+        bmp1 = New Bitmap(Filename.Replace("\", Path.DirectorySeparatorChar))
         Dim x As Integer
         For y As Integer = 719 To 20 Step -1
             For x = 90 To 380 Step 2
@@ -1866,7 +1868,7 @@ Public Class Mainfrm
     ''' </summary>
     Function GetStartOfPicX(ByVal Filename As String) As Integer
         Dim bmp1 As Bitmap
-        bmp1 = New Bitmap(Filename)
+        bmp1 = New Bitmap(Filename.Replace("\", Path.DirectorySeparatorChar))
         Dim x As Integer
         For y As Integer = 1 To 700
             For x = 90 To 380 Step 2
@@ -1984,7 +1986,7 @@ Public Class Mainfrm
         OpenF.Multiselect = True
         If OpenF.ShowDialog() <> DialogResult.Cancel Then
             ' This stores the folder of the first selected file.
-            WriteSetting("FileOpenFolder", Mid(OpenF.FileName, 1, InStrRev(OpenF.FileName, "\") - 1))
+            WriteSetting("FileOpenFolder", Mid(OpenF.FileName, 1, InStrRev(OpenF.FileName, Path.DirectorySeparatorChar) - 1))
             For Each itm As String In OpenF.FileNames
                 If File.Exists(Application.StartupPath & "\ffmpeg.exe") = False Then
                     Directory.SetCurrentDirectory(Application.StartupPath)
@@ -2041,7 +2043,7 @@ Public Class Mainfrm
         SF.Filter = "ISO Images|*.iso"
         SF.InitialDirectory = GetSetting("FileSaveFolder")
         If SF.ShowDialog <> DialogResult.Cancel Then
-            WriteSetting("FileSaveFolder", Mid(SF.FileName, 1, InStrRev(SF.FileName, "\") - 1))
+            WriteSetting("FileSaveFolder", Mid(SF.FileName, 1, InStrRev(SF.FileName, Path.DirectorySeparatorChar) - 1))
             cmdISO.Visible = False
             CancelExit = True
             cmdBurn.Enabled = False
