@@ -53,7 +53,11 @@ Module Helpers
     Function CloseMessageBox() As String
         Dim Box As Form = Nothing
         WaitFor(Function()
-                    Box = Application.OpenForms.Cast(Of Form).ToArray().FirstOrDefault(Function(F) F.GetType().Name = "MessageBoxForm")
+                    Try
+                        Box = Application.OpenForms.Cast(Of Form).ToArray().FirstOrDefault(Function(F) F.GetType().Name = "MessageBoxForm")
+                    Catch ex As InvalidOperationException
+                        ' The worker thread opened or closed a form meanwhile.
+                    End Try
                     Return Box IsNot Nothing
                 End Function)
         If Box Is Nothing Then Return ""
