@@ -6,16 +6,6 @@ Public Class DriveTests
 
     Private ReadOnly Drive As String = Path.Combine(Application.StartupPath, "dv")
 
-    ''' <summary>Step 3 after a conversion of the first clip into Folder's parent.</summary>
-    Private Function ShowDriveStep(ByVal Folder As String) As PellaVik.Mainfrm
-        Dim Wizard As PellaVik.Mainfrm = StartWizard()
-        Wizard.OpenF.FileName = MakeClip("first.avi")
-        Wizard.FB2.SelectedPath = Path.GetDirectoryName(Folder)
-        CurrentStep = 3
-        Wizard.UpdateStep()
-        Return Wizard
-    End Function
-
     <Fact>
     Public Sub StepThreeTellsBlankMediaFromAWrittenDisc()
         If Directory.Exists(Drive) Then Directory.Delete(Drive, True)

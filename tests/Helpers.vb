@@ -39,6 +39,16 @@ Module Helpers
         Wizard.UpdateStep()
     End Sub
 
+    ''' <summary>Step 3 after a conversion of the first clip into Folder's parent.</summary>
+    Function ShowDriveStep(ByVal Folder As String) As PellaVik.Mainfrm
+        Dim Wizard As PellaVik.Mainfrm = StartWizard()
+        Wizard.OpenF.FileName = MakeClip("first.avi")
+        Wizard.FB2.SelectedPath = Path.GetDirectoryName(Folder)
+        CurrentStep = 3
+        Wizard.UpdateStep()
+        Return Wizard
+    End Function
+
     Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 180) As Boolean
         Dim Deadline As Date = Now.AddSeconds(Seconds)
         While Not Condition()

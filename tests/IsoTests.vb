@@ -5,12 +5,8 @@ Public Class IsoTests
 
     ''' <summary>Runs StartISO as Create ISO does, once the file is chosen; returns the message box title.</summary>
     Private Function CreateIso(ByVal Folder As String, ByVal Image As String) As String
-        Dim Wizard As PellaVik.Mainfrm = StartWizard()
-        Wizard.OpenF.FileName = MakeClip("first.avi")
-        Wizard.FB2.SelectedPath = Path.GetDirectoryName(Folder)
+        Dim Wizard As PellaVik.Mainfrm = ShowDriveStep(Folder)
         Wizard.SF.FileName = Image
-        CurrentStep = 3
-        Wizard.UpdateStep()
         Dim Writer As New Threading.Thread(AddressOf Wizard.StartISO)
         Writer.Start()
         Dim Title As String = CloseMessageBox()
