@@ -545,7 +545,11 @@ Public Class Mainfrm
         proc.StartInfo.RedirectStandardError = True
         Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
         proc.Start()
-        proc.PriorityClass = ProcessPriorityClass.AboveNormal
+        Try
+            proc.PriorityClass = ProcessPriorityClass.AboveNormal
+        Catch ex As Exception
+
+        End Try
         x = 0
         prevvalclosing = 0
         prevval = 0
@@ -608,7 +612,11 @@ Public Class Mainfrm
             proc.StartInfo.RedirectStandardError = True
             Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
             proc.Start()
-            proc.PriorityClass = ProcessPriorityClass.AboveNormal
+            Try
+                proc.PriorityClass = ProcessPriorityClass.AboveNormal
+            Catch ex As Exception
+
+            End Try
 
             While proc.HasExited = False
                 Dim message1 As String = proc.StandardError.ReadLine
