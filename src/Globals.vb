@@ -67,7 +67,7 @@ Module Globals
                 dirs.Add(fo)
             Next
         End If
-        For Each dir As String In IO.Directory.GetDirectories(dirInfo, dirPattern)
+        For Each dir As String In IO.Directory.GetDirectories(dirInfo, If(incsdirs, dirPattern, "*"))
             If incdirs Then
                 If doesleep Then System.Threading.Thread.Sleep(10)
                 al.AddRange(GetAllFiles(dir, dirPattern, filePattern, True))
