@@ -55,6 +55,8 @@ Public Class CRegistry
         Catch ex As Exception
             Value = DefaultValue
             Return Value
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
 
     End Function
@@ -89,6 +91,8 @@ Public Class CRegistry
         Catch ex As Exception
             Value = DefaultValue
             Return Value
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
 
     End Function
@@ -128,6 +132,8 @@ Public Class CRegistry
 
         Catch ex As Exception
             Return False
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
 
     End Function
@@ -156,11 +162,13 @@ Public Class CRegistry
                     RegKey = Registry.CurrentConfig.CreateSubKey(SubKey)
             End Select
 
-            ' Success only means no exception was thrown; the returned key is not kept.
+            ' Success only means no exception was thrown; the returned key is closed, not kept.
             Return True
 
         Catch ex As Exception
             Return False
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
 
     End Function
@@ -226,10 +234,11 @@ Public Class CRegistry
             ' The stored value kind follows the runtime type of Value. For example, an Integer is
             ' stored as a DWORD and a String as a string value.
             RegKey.SetValue(Item, Value)
-            RegKey.Close()
             Return True
         Catch ex As Exception
             Return False
+        Finally
+            If RegKey IsNot Nothing Then RegKey.Close()
         End Try
 
     End Function
