@@ -832,10 +832,10 @@ Public Class Mainfrm
             End If
             Dim mins() As String = Split(Duration, ":")
 
-            ' Duration must be hh:mm:ss.xx with hours 0–23, or the Date constructor throws. Only
-            ' the first two characters of the seconds part are used. Example: "01:02:03.45" gives
+            ' Duration is hh:mm:ss.xx, as cmdStart_Click checked; hours may pass 23. Only the
+            ' first two characters of the seconds part are used. Example: "01:02:03.45" gives
             ' TotSec 3723.
-            Dim StartDate As New Date(2000, 1, 1, CInt(mins(0)), CInt(mins(1)), CInt(Mid(mins(2), 1, 2)))
+            Dim StartDate As Date = New Date(2000, 1, 1).AddSeconds(CInt(mins(0)) * 3600 + CInt(mins(1)) * 60 + CInt(Mid(mins(2), 1, 2)))
             TotSec = Math.Abs(DateDiff(DateInterval.Second, StartDate, New Date(2000, 1, 1, 0, 0, 0)))
 
             Dim NTotSec As Long = Math.Abs(DateDiff(DateInterval.Second, StartDate, New Date(2000, 1, 1, 0, 0, 0)))
@@ -1365,23 +1365,23 @@ Public Class Mainfrm
                     EnableControlsForEncoding()
                     Exit Sub
                 End If
-            End If
 
-            proc = New Process
-            proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "dvdauthor.exe")
-            proc.StartInfo.WorkingDirectory = Application.StartupPath
-            ' The -T pass writes the table of contents, so it has to run after every titleset
-            ' exists in OL.
-            proc.StartInfo.Arguments = "-T -o " & ControlChars.Quote & OL & ControlChars.Quote
-            proc.StartInfo.UseShellExecute = False
-            proc.StartInfo.RedirectStandardOutput = True
-            proc.StartInfo.CreateNoWindow = True
-            proc.StartInfo.RedirectStandardError = True
-            Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
-            proc.Start()
-            While proc.HasExited = False
-                sleep(20)
-            End While
+                proc = New Process
+                proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "dvdauthor.exe")
+                proc.StartInfo.WorkingDirectory = Application.StartupPath
+                ' The -T pass writes the table of contents, so it has to run after every titleset
+                ' exists in OL.
+                proc.StartInfo.Arguments = "-T -o " & ControlChars.Quote & OL & ControlChars.Quote
+                proc.StartInfo.UseShellExecute = False
+                proc.StartInfo.RedirectStandardOutput = True
+                proc.StartInfo.CreateNoWindow = True
+                proc.StartInfo.RedirectStandardError = True
+                Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
+                proc.Start()
+                While proc.HasExited = False
+                    sleep(20)
+                End While
+            End If
         End If
 
         If Abort Then
@@ -1457,9 +1457,6 @@ Public Class Mainfrm
         End If
 
         Abort = False
-        VideoWidth = Nothing
-        VideoHeight = Nothing
-        Duration = ""
 
         Dim InName As String = OpenF.FileName
 
@@ -1483,6 +1480,9 @@ Public Class Mainfrm
         ClearCreateTempFolder()
 
         For Each itm As String In LB.Items
+            VideoWidth = Nothing
+            VideoHeight = Nothing
+            Duration = ""
 
             Dim proc As New Process
             proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "ffmpeg.exe")
@@ -1539,9 +1539,9 @@ Public Class Mainfrm
             Catch ex As Exception
 
             End Try
-            ' Every listed file must yield a duration and positive width and height, or nothing is
-            ' encoded.
-            If Not (Duration = "") And VideoWidth > 0 And VideoHeight > 0 Then
+            ' Every listed file must yield a duration in hh:mm:ss form (not "N/A") and positive
+            ' width and height, or nothing is encoded.
+            If Duration Like "*:*:*" And VideoWidth > 0 And VideoHeight > 0 Then
             Else
                 MsgBox("Error: The attributes of the video could not be retrieved.", MsgBoxStyle.Critical, "Error creating DVD")
                 EnableControlsForEncoding()
@@ -1686,9 +1686,9 @@ Public Class Mainfrm
         proc.StartInfo.RedirectStandardError = True
         Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
         proc.Start()
+        Dim abc As String = proc.StandardOutput.ReadToEnd
         proc.WaitForExit()
 
-        Dim abc As String = proc.StandardOutput.ReadToEnd
         ' Burning is offered only when the output reports blank disc status and mounted DVD media
         ' with write speeds.
         If abc Like "*Disc status*blank*" And abc Like "*Mounted Media*DVD*Write Speed*" Then

@@ -60,16 +60,19 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub StartStopsOnAFileWithoutSizeOrDuration()
-        Dim Wizard As PellaVik.Mainfrm = StartWizard()
-        Wizard.OpenF.FileName = NoVideo()
-        Wizard.LB.Items.Add(Wizard.OpenF.FileName)
-        ShowConvertStep(Wizard, WorkFolder)
-        Dim Click As New Threading.Thread(AddressOf Wizard.cmdStart.PerformClick)
-        Click.Start()
-        Assert.Equal("Error creating DVD", CloseMessageBox())
-        Click.Join()
-        Assert.True(Wizard.cmdStart.Enabled)
-        Wizard.Close()
+        ' A raw H.264 stream has a size, but ffmpeg gives its duration as N/A.
+        For Each FileName As String In {NoVideo(), MakeClip("stream.h264")}
+            Dim Wizard As PellaVik.Mainfrm = StartWizard()
+            Wizard.OpenF.FileName = FileName
+            Wizard.LB.Items.Add(Wizard.OpenF.FileName)
+            ShowConvertStep(Wizard, WorkFolder)
+            Dim Click As New Threading.Thread(AddressOf Wizard.cmdStart.PerformClick)
+            Click.Start()
+            Assert.Equal("Error creating DVD", CloseMessageBox())
+            Click.Join()
+            Assert.True(Wizard.cmdStart.Enabled)
+            Wizard.Close()
+        Next
     End Sub
 
 End Class
