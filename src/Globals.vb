@@ -14,7 +14,7 @@ Module Globals
 
 
 
-    Public Function tt(ByVal n As Object) As String
+    Public Function TwoDigits(ByVal n As Object) As String
 
         ' Keeps only the last two characters, so 5 becomes "05" and 123 becomes "23".
         Return Microsoft.VisualBasic.Right("000" & n.ToString, 2)

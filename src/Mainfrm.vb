@@ -310,16 +310,16 @@ Public Class Mainfrm
             DropDrive.Items.Add(cDrive("Drive").ToString & " " & cDrive("Name").ToString)
         Next
 
-        Dim z As Boolean = False
+        Dim DriveFound As Boolean = False
         For i2 As Integer = 0 To DropDrive.Items.Count - 1
             If GetSetting("Drive") = DropDrive.Items.Item(i2).ToString Then
                 DropDrive.SelectedIndex = i2
-                z = True
+                DriveFound = True
                 Exit For
             End If
         Next
 
-        If DropDrive.Items.Count <> 0 And z = False Then
+        If DropDrive.Items.Count <> 0 And DriveFound = False Then
             DropDrive.SelectedIndex = 0
         End If
 
@@ -621,9 +621,9 @@ Public Class Mainfrm
             While proc.HasExited = False
                 Dim message1 As String = proc.StandardError.ReadLine
                 If InStr(message1, "estimate finish") > 0 Then
-                    Dim ProgVal2ed As Integer = InStr(message1, "%") - 1
+                    Dim progval2 As Integer = InStr(message1, "%") - 1
                     prevval = x
-                    x = CInt(Mid(message1, 1, ProgVal2ed).Trim)
+                    x = CInt(Mid(message1, 1, progval2).Trim)
                     lblstat2.Text = "Writing: " & x.ToString & "%"
                     Progburn.Value = x
                 ElseIf Progburn.Value > 72 Then
@@ -768,45 +768,45 @@ Public Class Mainfrm
             Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
             Try
                 proc.Start()
-                Dim ab As String = ""
+                Dim ProbeOutput As String = ""
                 Try
                     ' Reading stderr to the end before WaitForExit keeps ffmpeg from blocking on a
                     ' full pipe while this thread waits for it.
-                    ab = proc.StandardError.ReadToEnd
+                    ProbeOutput = proc.StandardError.ReadToEnd
                     proc.WaitForExit()
-                    StartP = InStr(ab, "Video:")
+                    StartP = InStr(ProbeOutput, "Video:")
                     If StartP > 1 Then
-                        While InStr(StartP + 1, ab, "x") > 0
-                            StartP = InStr(StartP + 1, ab, "x")
+                        While InStr(StartP + 1, ProbeOutput, "x") > 0
+                            StartP = InStr(StartP + 1, ProbeOutput, "x")
                             If StartP > 1 Then
-                                If Mid(ab, StartP - 1, 1) Like "[0-9]" And Mid(ab, StartP + 1, 1) Like "[0-9]" Then
-                                    Do Until Mid(ab, StartP, 1) = " "
+                                If Mid(ProbeOutput, StartP - 1, 1) Like "[0-9]" And Mid(ProbeOutput, StartP + 1, 1) Like "[0-9]" Then
+                                    Do Until Mid(ProbeOutput, StartP, 1) = " "
                                         StartP -= 1
                                     Loop
                                     StartP += 1
                                     EndP = StartP
-                                    Do Until Mid(ab, EndP, 1) = " "
+                                    Do Until Mid(ProbeOutput, EndP, 1) = " "
                                         EndP += 1
                                     Loop
-                                    Dim abc2 As String = Mid(ab, StartP, EndP - StartP)
-                                    VideoWidth = CInt(Split(abc2, "x")(0))
-                                    VideoHeight = CInt(Split(abc2, "x")(1))
+                                    Dim SizeText As String = Mid(ProbeOutput, StartP, EndP - StartP)
+                                    VideoWidth = CInt(Split(SizeText, "x")(0))
+                                    VideoHeight = CInt(Split(SizeText, "x")(1))
                                     Exit While
                                 End If
                             End If
                         End While
                     End If
-                    StartP = InStr(ab, "Duration:")
+                    StartP = InStr(ProbeOutput, "Duration:")
                     If StartP > 1 Then
-                        Do Until Mid(ab, StartP, 1) = " "
+                        Do Until Mid(ProbeOutput, StartP, 1) = " "
                             StartP += 1
                         Loop
                         StartP += 1
                         EndP = StartP
-                        Do Until Mid(ab, EndP, 1) = ","
+                        Do Until Mid(ProbeOutput, EndP, 1) = ","
                             EndP += 1
                         Loop
-                        Duration = Mid(ab, StartP, EndP - StartP)
+                        Duration = Mid(ProbeOutput, StartP, EndP - StartP)
                     End If
                 Catch ex As Exception
 
@@ -1145,21 +1145,21 @@ Public Class Mainfrm
                         Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
                         Try
                             proc.Start()
-                            Dim ab As String = ""
+                            Dim ProbeOutput As String = ""
                             Try
-                                ab = proc.StandardError.ReadToEnd
+                                ProbeOutput = proc.StandardError.ReadToEnd
                                 proc.WaitForExit()
-                                Dim StartP2 As Integer = InStr(ab, "Duration:")
+                                Dim StartP2 As Integer = InStr(ProbeOutput, "Duration:")
                                 If StartP2 > 1 Then
-                                    Do Until Mid(ab, StartP2, 1) = " "
+                                    Do Until Mid(ProbeOutput, StartP2, 1) = " "
                                         StartP2 += 1
                                     Loop
                                     StartP2 += 1
                                     Dim EndP2 As Integer = StartP2
-                                    Do Until Mid(ab, EndP2, 1) = ","
+                                    Do Until Mid(ProbeOutput, EndP2, 1) = ","
                                         EndP2 += 1
                                     Loop
-                                    DurationTemp = Mid(ab, StartP2, EndP2 - StartP2)
+                                    DurationTemp = Mid(ProbeOutput, StartP2, EndP2 - StartP2)
                                 End If
                             Catch ex As Exception
 
@@ -1206,7 +1206,7 @@ Public Class Mainfrm
                         While TotSec / 60 > 5
                             TotSec -= 300
                             If ChapLine <> "" Then ChapLine &= ","
-                            ChapLine &= tt(SD.Hour) & ":" & tt(SD.Minute) & ":00.0"
+                            ChapLine &= TwoDigits(SD.Hour) & ":" & TwoDigits(SD.Minute) & ":00.0"
                             SD = DateAdd(DateInterval.Minute, 5, SD)
                         End While
                         Dim loopstr As String = ""
@@ -1495,43 +1495,43 @@ Public Class Mainfrm
             Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
             Try
                 proc.Start()
-                Dim ab As String = ""
+                Dim ProbeOutput As String = ""
                 Try
-                    ab = proc.StandardError.ReadToEnd
+                    ProbeOutput = proc.StandardError.ReadToEnd
                     proc.WaitForExit()
-                    Dim StartP As Integer = InStr(ab, "Video:")
+                    Dim StartP As Integer = InStr(ProbeOutput, "Video:")
                     If StartP > 1 Then
-                        While InStr(StartP + 1, ab, "x") > 0
-                            StartP = InStr(StartP + 1, ab, "x")
+                        While InStr(StartP + 1, ProbeOutput, "x") > 0
+                            StartP = InStr(StartP + 1, ProbeOutput, "x")
                             If StartP > 1 Then
-                                If Mid(ab, StartP - 1, 1) Like "[0-9]" And Mid(ab, StartP + 1, 1) Like "[0-9]" Then
-                                    Do Until Mid(ab, StartP, 1) = " "
+                                If Mid(ProbeOutput, StartP - 1, 1) Like "[0-9]" And Mid(ProbeOutput, StartP + 1, 1) Like "[0-9]" Then
+                                    Do Until Mid(ProbeOutput, StartP, 1) = " "
                                         StartP -= 1
                                     Loop
                                     StartP += 1
                                     Dim EndP As Integer = StartP
-                                    Do Until Mid(ab, EndP, 1) = " "
+                                    Do Until Mid(ProbeOutput, EndP, 1) = " "
                                         EndP += 1
                                     Loop
-                                    Dim abc2 As String = Mid(ab, StartP, EndP - StartP)
-                                    VideoWidth = CInt(Split(abc2, "x")(0))
-                                    VideoHeight = CInt(Split(abc2, "x")(1))
+                                    Dim SizeText As String = Mid(ProbeOutput, StartP, EndP - StartP)
+                                    VideoWidth = CInt(Split(SizeText, "x")(0))
+                                    VideoHeight = CInt(Split(SizeText, "x")(1))
                                     Exit While
                                 End If
                             End If
                         End While
                     End If
-                    StartP = InStr(ab, "Duration:")
+                    StartP = InStr(ProbeOutput, "Duration:")
                     If StartP > 1 Then
-                        Do Until Mid(ab, StartP, 1) = " "
+                        Do Until Mid(ProbeOutput, StartP, 1) = " "
                             StartP += 1
                         Loop
                         StartP += 1
                         Dim EndP As Integer = StartP
-                        Do Until Mid(ab, EndP, 1) = ","
+                        Do Until Mid(ProbeOutput, EndP, 1) = ","
                             EndP += 1
                         Loop
-                        Duration = Mid(ab, StartP, EndP - StartP)
+                        Duration = Mid(ProbeOutput, StartP, EndP - StartP)
                     End If
                 Catch ex As Exception
 
@@ -1686,21 +1686,21 @@ Public Class Mainfrm
         proc.StartInfo.RedirectStandardError = True
         Log(Path.GetFileName(proc.StartInfo.FileName) & " " & proc.StartInfo.Arguments)
         proc.Start()
-        Dim abc As String = proc.StandardOutput.ReadToEnd
+        Dim MediaReport As String = proc.StandardOutput.ReadToEnd
         proc.WaitForExit()
 
         ' Burning is offered only when the output reports blank disc status and mounted DVD media
         ' with write speeds.
-        If abc Like "*Disc status*blank*" And abc Like "*Mounted Media*DVD*Write Speed*" Then
-            Dim mline As Integer = InStr(abc, "Mounted Media:")
-            mline = InStr(mline, abc, ", ") + 2
-            Dim endmline As Integer = InStr(mline, abc, vbCrLf)
+        If MediaReport Like "*Disc status*blank*" And MediaReport Like "*Mounted Media*DVD*Write Speed*" Then
+            Dim mline As Integer = InStr(MediaReport, "Mounted Media:")
+            mline = InStr(mline, MediaReport, ", ") + 2
+            Dim endmline As Integer = InStr(mline, MediaReport, vbCrLf)
             ' The label shows the Mounted Media line from just after its first ", " up to the line
             ' break.
-            lblBlank.Text = Mid(abc, mline, endmline - mline)
+            lblBlank.Text = Mid(MediaReport, mline, endmline - mline)
             ' A layout larger than DVDRSize needs "double layer" somewhere in the media report.
             If DVDSize > DVDRSize Then
-                If (InStr(LCase(abc), "double layer") > 0) = True Then
+                If (InStr(LCase(MediaReport), "double layer") > 0) = True Then
                     cmdBurn.Enabled = True
                     DropSpeed.Enabled = True
                 End If
@@ -1709,38 +1709,38 @@ Public Class Mainfrm
                 DropSpeed.Enabled = True
             End If
             If DropSpeed.Enabled = True Then
-                Dim tel As Integer = 1
+                Dim Pos As Integer = 1
                 DropSpeed.Items.Clear()
                 Speeds.Clear()
                 ' For each "Write Speed #" entry, the integer part is the text before the next
                 ' ".", starting two characters back and skipping spaces and tabs, so it holds at
                 ' most two digits. The fraction is the text from the "." up to "x", and a fraction
                 ' of "0" is dropped. Example: "8.0x" gives "8" and "2.4x" gives "2.4".
-                While InStr(tel, abc, "Write Speed #") > 0
-                    tel = InStr(tel, abc, "Write Speed #") + 2
-                    tel = InStr(tel, abc, "#") + 1
-                    endmline = InStr(tel, abc, ".")
-                    tel = InStr(tel, abc, ".") - 2
+                While InStr(Pos, MediaReport, "Write Speed #") > 0
+                    Pos = InStr(Pos, MediaReport, "Write Speed #") + 2
+                    Pos = InStr(Pos, MediaReport, "#") + 1
+                    endmline = InStr(Pos, MediaReport, ".")
+                    Pos = InStr(Pos, MediaReport, ".") - 2
                     Do
-                        If Mid(abc, tel, 1) = " " Or Mid(abc, tel, 1) = Chr(9) Then
-                            tel += 1
+                        If Mid(MediaReport, Pos, 1) = " " Or Mid(MediaReport, Pos, 1) = Chr(9) Then
+                            Pos += 1
                         Else
                             Exit Do
                         End If
                     Loop
-                    Dim pp2 As Integer = endmline + 1
-                    Dim pp As Integer = tel
-                    pp = InStr(pp, abc, "x")
-                    Dim btw As String = Mid(abc, pp2, pp - pp2)
-                    If btw = "0" Then
-                        btw = ""
+                    Dim FractionStart As Integer = endmline + 1
+                    Dim XPos As Integer = Pos
+                    XPos = InStr(XPos, MediaReport, "x")
+                    Dim Fraction As String = Mid(MediaReport, FractionStart, XPos - FractionStart)
+                    If Fraction = "0" Then
+                        Fraction = ""
                     Else
-                        btw = "." & btw
+                        Fraction = "." & Fraction
                     End If
                     ' Insert(0) reverses the listed order, and the same position is used in both
                     ' lists so each speed matches its label.
-                    DropSpeed.Items.Insert(0, Mid(abc, tel, endmline - tel) & btw & "x Speed")
-                    Speeds.Insert(0, Mid(abc, tel, endmline - tel) & btw)
+                    DropSpeed.Items.Insert(0, Mid(MediaReport, Pos, endmline - Pos) & Fraction & "x Speed")
+                    Speeds.Insert(0, Mid(MediaReport, Pos, endmline - Pos) & Fraction)
                 End While
                 If DropSpeed.Items.Count = 0 Then
                     DropSpeed.Enabled = False
