@@ -441,7 +441,6 @@ Public Class Mainfrm
         Dim OL As String = FB2.SelectedPath & "\DVD-VIDEO - " & InName
 
         Dim proc As New Process
-        proc = New Process
         proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "mkisofs.exe")
         proc.StartInfo.WorkingDirectory = Application.StartupPath
         ' mkisofs builds the image from the authored folder. An existing ISO is deleted first, and
@@ -532,7 +531,6 @@ Public Class Mainfrm
         Dim OL As String = FB2.SelectedPath & "\DVD-VIDEO - " & InName
         UnlockCDDrives()
         Dim proc As New Process
-        proc = New Process
         proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "growisofs.exe")
         proc.StartInfo.WorkingDirectory = Application.StartupPath
         ' The first two characters of the drive item form the letter, for example "D:" from "D:
@@ -752,7 +750,6 @@ Public Class Mainfrm
 
         TotSize = 0
 
-        proc = New Process
         Dim pcount As Integer = 0
         For Each itm As String In LB.Items
             Dim TotSec As Integer
@@ -853,7 +850,7 @@ Public Class Mainfrm
             End If
             proc = New Process
             proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "ffmpeg.exe")
-            proc.StartInfo.Arguments = threadStr & "-i " & ControlChars.Quote & itm & ControlChars.Quote & " -s 720x" & TargetHeight.ToString & " -ss " & CInt(NTotSec / 2).ToString & " -vframes 1 " & ControlChars.Quote & Application.StartupPath & "\temp\temp.png" & ControlChars.Quote
+            proc.StartInfo.Arguments = threadStr & "-i " & ControlChars.Quote & itm & ControlChars.Quote & " -s " & TargetWidth.ToString & "x" & TargetHeight.ToString & " -ss " & CInt(NTotSec / 2).ToString & " -vframes 1 " & ControlChars.Quote & Application.StartupPath & "\temp\temp.png" & ControlChars.Quote
             proc.StartInfo.WorkingDirectory = Application.StartupPath
             proc.StartInfo.UseShellExecute = False
             proc.StartInfo.CreateNoWindow = True
@@ -878,7 +875,7 @@ Public Class Mainfrm
                 lblStat.Text = "Removing Borders (2)..."
                 proc = New Process
                 proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "ffmpeg.exe")
-                proc.StartInfo.Arguments = threadStr & "-i " & ControlChars.Quote & itm & ControlChars.Quote & " -s 720x" & TargetHeight.ToString & " -ss " & CInt(NTotSec / 1.5).ToString & " -vframes 1 " & ControlChars.Quote & Application.StartupPath & "\temp\temp2.png" & ControlChars.Quote
+                proc.StartInfo.Arguments = threadStr & "-i " & ControlChars.Quote & itm & ControlChars.Quote & " -s " & TargetWidth.ToString & "x" & TargetHeight.ToString & " -ss " & CInt(NTotSec / 1.5).ToString & " -vframes 1 " & ControlChars.Quote & Application.StartupPath & "\temp\temp2.png" & ControlChars.Quote
                 proc.StartInfo.WorkingDirectory = Application.StartupPath
                 proc.StartInfo.UseShellExecute = False
                 proc.StartInfo.CreateNoWindow = True
@@ -1047,7 +1044,7 @@ Public Class Mainfrm
                     ' The crop amounts are added to the scaled size, so once cropping and padding
                     ' are applied the frame is 720 wide and TargetHeight tall. -padbottom receives
                     ' MarginTop and -padtop receives MarginBottom.
-                    LetterString = "-s " & CStr(720 + SXL + SXR) & "x" & CStr(TargetHeight - (MarginTop + MarginBottom) + (SY + EY)) & " -padbottom " & CStr(MarginTop) & " -padtop " & CStr(MarginBottom) & " "
+                    LetterString = "-s " & CStr(TargetWidth + SXL + SXR) & "x" & CStr(TargetHeight - (MarginTop + MarginBottom) + (SY + EY)) & " -padbottom " & CStr(MarginTop) & " -padtop " & CStr(MarginBottom) & " "
 
                     Dim MPGLengthStr As String = ""
 
@@ -1079,7 +1076,7 @@ Public Class Mainfrm
 
                     ' Encoding and authoring progress share a 0–1000 scale, which the label shows
                     ' as a percentage.
-                    ProgEncode.Maximum = 1000 * 1
+                    ProgEncode.Maximum = 1000
                     ProgEncode.Minimum = 0
 
                     proc = New Process
@@ -1115,7 +1112,7 @@ Public Class Mainfrm
                                     ' CInt(333.3 / 600 * 300) = 333 + 167 = 500. Only the text
                                     ' between "time=" and the first "." is read, and it must
                                     ' convert with CInt.
-                                    ProgEncode.Value = CInt((pcount - 1) * (1 * (1000 / (LB.Items.Count * 1)))) + CInt((1000 / (LB.Items.Count * 1) / TotSec) * (CInt(Mid(AllItems, StPosP, EndPosP - StPosP)) / 1))
+                                    ProgEncode.Value = CInt((pcount - 1) * (1000 / LB.Items.Count)) + CInt((1000 / LB.Items.Count / TotSec) * CInt(Mid(AllItems, StPosP, EndPosP - StPosP)))
                                     ProgEncode.Update()
                                     lblStat.Text = "Encoding: " & CInt(100 / ProgEncode.Maximum * ProgEncode.Value).ToString & "%"
                                 End If
@@ -1291,7 +1288,7 @@ Public Class Mainfrm
                                 ' During the fixing pass, the MB figure after "at" fills 900–1000,
                                 ' scaled by TotSize. Example: TotSize 2000 and "at 1000MB" gives
                                 ' 900 + 50 = 950. TotSize must be above zero.
-                                ProgEncode.Value = 900 + CInt((100 / TotSize) * (CInt(Mid(AllItems, StPosP, EndPosP - StPosP)) / 1))
+                                ProgEncode.Value = 900 + CInt((100 / TotSize) * CInt(Mid(AllItems, StPosP, EndPosP - StPosP)))
                                 ProgEncode.Update()
                                 lblStat.Text = "Authoring DVD: " & CInt(100 / ProgEncode.Maximum * ProgEncode.Value).ToString & "%"
                             End If
@@ -1314,7 +1311,7 @@ Public Class Mainfrm
                             If Me.Created Then
                                 ' The first authoring pass maps MB written onto 0–900. Example:
                                 ' TotSize 2000 and "at 1000MB" gives 450.
-                                ProgEncode.Value = 0 + CInt((900 / TotSize) * (CInt(Mid(AllItems, StPosP, EndPosP - StPosP)) / 1))
+                                ProgEncode.Value = CInt((900 / TotSize) * CInt(Mid(AllItems, StPosP, EndPosP - StPosP)))
                                 ProgEncode.Update()
                                 lblStat.Text = "Authoring DVD: " & CInt(100 / ProgEncode.Maximum * ProgEncode.Value).ToString & "%"
                             End If
@@ -1964,7 +1961,7 @@ Public Class Mainfrm
     End Function
 
     Public Function GetSettingInt(ByVal Setting As String, Optional ByVal DefVal As Integer = 0) As Integer
-        Return CInt(reg.GetValueInt(CRegistry.RootKey.HKEY_CURRENT_USER, "SOFTWARE\PellaVik", Setting, DefVal))
+        Return reg.GetValueInt(CRegistry.RootKey.HKEY_CURRENT_USER, "SOFTWARE\PellaVik", Setting, DefVal)
     End Function
 
     Public Sub WriteSetting(ByVal Setting As String, ByVal Value As Object)
